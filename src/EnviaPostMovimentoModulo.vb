@@ -47,6 +47,7 @@ Module EnviaPostMovimentoModulo
             statusCode = 7
         Else
             statusCode = httpResponse.StatusCode
+            httpResponse.Close()
         End If
 
         Return statusCode

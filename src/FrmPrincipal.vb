@@ -253,6 +253,7 @@ Public Class FrmPrincipal
         Dim InsertLog As String = "UPDATE OR INSERT INTO TBL_CDP_INTEGRADOR( ID,HORA,VERSAO)VALUES(1, CURRENT_TIME,'" & Me.Text & "') matching (ID)"
         Dim cmd4 As New FbCommand(InsertLog, cn)
         cmd4.ExecuteNonQuery()
+        cn.Close()
         Try
             btnRecebePromo.Enabled = True
         Catch ex As Exception
@@ -460,6 +461,7 @@ Public Class FrmPrincipal
         cmd = New FbCommand(sql, cn)
         cmd.Parameters.AddWithValue("@NR_CAIXA", txtNrCxMovimentacao.Text)
         cmd.ExecuteNonQuery()
+        cn.Close()
 
         MessageBox.Show("Os Movimentos do dia: " & dtpMavimentacao.Value.Date & " Seram enviados nos proximos Ciclos de Envio! ", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
@@ -779,6 +781,8 @@ Public Class FrmPrincipal
 
             MessageBox.Show("Não foi encontrado solicitaçoes de reenvio de fechamento Diario ", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+        ElseIf retornoSolicitacaoFechamento <> "null" Then
+            TextBox1.Text = retornoSolicitacaoFechamento
         End If
     End Sub
 
@@ -790,6 +794,8 @@ Public Class FrmPrincipal
 
             MessageBox.Show("Não foi encontrado solicitaçoes de reenvio de vendas ", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+        ElseIf retornoSolicitacaoFechamento <> "null" Then
+            TextBox1.Text = retornoSolicitacaoFechamento
         End If
 
     End Sub
