@@ -69,6 +69,7 @@ Module Ambiente
             End Try
         Next
         Assert.False(api.HasExited, "a API de stubs/ não iniciou")
+        Net.ServicePointManager.FindServicePoint(New Uri("http://localhost:8085/")).CloseConnectionGroup("")
     End Sub
 
     Function Recebidos() As String
@@ -109,6 +110,7 @@ Module Ambiente
         Finally
             fecha.Stop()
             fecha.Dispose()
+            Application.DoEvents()
         End Try
         Return textos
     End Function

@@ -17,4 +17,14 @@ Public Class InicioTests
         End Using
         Assert.Single(Linhas("select 1 from rdb$relations where rdb$relation_name='TBL_CDP_INTEGRADOR'"))
     End Sub
+
+    <Fact>
+    Public Sub InicioSemOsArquivosIniAvisaDeCadaUm()
+        For Each arquivo In {"McBancoFB.ini", "urlScanntech.ini"}
+            File.Delete(Path.Combine(Application.StartupPath, arquivo))
+        Next
+        Using formulario As New Clubedepromocoes.FrmPrincipal
+            Assert.Equal({"Nao foi localizado o arquivo de configuração de base de dados", "Nao foi localizado o arquivo de configuração de URL"}, Mensagens(Sub() formulario.Show()))
+        End Using
+    End Sub
 End Class
