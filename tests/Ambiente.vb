@@ -94,6 +94,11 @@ Module Ambiente
         Return Path.Combine(Application.StartupPath, "Logs")
     End Function
 
+    ' Clicks botao as its user would, closing each message box the click shows, and gives back their texts.
+    Function Clica(botao As Button) As List(Of String)
+        Return Mensagens(Sub() botao.PerformClick())
+    End Function
+
     ' Runs acao, closing each message box it shows, and gives back their texts.
     Function Mensagens(acao As Action) As List(Of String)
         Dim textos As New List(Of String)

@@ -3,10 +3,6 @@ Imports System.Reflection
 Public Class ConfiguracaoTests
     Const Configuracao As String = "SELECT ENDERECO_API, IDEMPRESA, IDLOCAL, INTERVALO_ENVIO, SENHA_MC FROM TBL_CDP_CONFIG"
 
-    Function Clica(botao As Button) As List(Of String)
-        Return Mensagens(Sub() botao.PerformClick())
-    End Function
-
     <Fact>
     Public Sub SalvarGravaConfiguracaoQueOProximoInicioLe()
         LimpaBanco()

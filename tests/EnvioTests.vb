@@ -16,10 +16,6 @@ Public Class EnvioTests
         Executa("INSERT INTO MC13_PARCELAS VALUES ('001 1001', 1, -15, 'T')")
     End Sub
 
-    Function ClicaEnviaMovimentacao(formulario As Clubedepromocoes.FrmPrincipal) As List(Of String)
-        Return Mensagens(Sub() formulario.btnEnviaDados.PerformClick())
-    End Function
-
     <Fact>
     Public Sub EnviaMovimentacaoPostaVendasEMarcaEnviadas()
         LimpaBanco()
@@ -27,7 +23,7 @@ Public Class EnvioTests
         InsereVendaComItensEPagamentos()
         InsereVenda("001 1002", 11, 20D, 0D, "S", 2, "N")
         Using formulario = AbreFormulario()
-            Assert.Equal({"Envio de movimentação realizado com sucesso! "}, ClicaEnviaMovimentacao(formulario))
+            Assert.Equal({"Envio de movimentação realizado com sucesso! "}, Clica(formulario.btnEnviaDados))
             Assert.Contains("CX:1-001 1001 OK", formulario.txtLogEnvio.Text)
             Assert.Contains("CX:2-001 1002 OK", formulario.txtLogEnvio.Text)
         End Using
@@ -48,7 +44,7 @@ Public Class EnvioTests
         Executa("UPDATE TBL_CDP_CONFIG SET SENHA_MC='Basic ZXJyYWRh'")
         InsereVenda("001 1001", 10, 50D, 5D, "N", 1, "N")
         Using formulario = AbreFormulario()
-            ClicaEnviaMovimentacao(formulario)
+            Clica(formulario.btnEnviaDados)
             Assert.Contains("CX:1-001 1001 ERRO", formulario.txtLogEnvio.Text)
         End Using
         Assert.Equal({"E"}, Linhas("SELECT ENVIADO FROM TBL_CDP_VENDA"))
@@ -66,9 +62,9 @@ Public Class EnvioTests
         InsereVenda("002 2001", 14, 12.5D, 0D, "N", 2, "S")
         InsereVenda("002 2002", 15, 99D, 0D, "N", 2, "N")
         Using formulario = AbreFormulario()
-            Dim aviso = Mensagens(Sub() formulario.btnEnviaFechamento.PerformClick())
+            Dim aviso = Clica(formulario.btnEnviaFechamento)
             Assert.Equal({"O fechamento do dia: " & ontem.ToString("dd/MM/yyyy") & " vai ser enviados nos proximos ciclos de Envio! "}, aviso)
-            Mensagens(Sub() formulario.btnEnviaFechamento.PerformClick())
+            Clica(formulario.btnEnviaFechamento)
         End Using
         Assert.Equal({"1|75|3|20|1|S", "2|12.5|1|0|0|S"},
                      Linhas("SELECT NR_CAIXA, VALORMOV, MOVIMENTO, VALOR_CANCELADO, MOVIMENTO_CANCELADO, ENVIADO FROM TBL_CDP_FECHAMENTO ORDER BY NR_CAIXA"))
@@ -87,12 +83,12 @@ Public Class EnvioTests
         InsereVenda("002 2001", 10, 50D, 0D, "N", 2, "S", dia)
         InsereVenda("001 1000", 10, 50D, 0D, "N", 1, "S", dia.AddDays(-1))
         Using formulario = AbreFormulario()
-            ClicaEnviaMovimentacao(formulario)
+            Clica(formulario.btnEnviaDados)
             formulario.dtpMavimentacao.Value = dia
             formulario.txtNrCxMovimentacao.Text = "1"
-            Mensagens(Sub() formulario.btnReenviaMov.PerformClick())
+            Clica(formulario.btnReenviaMov)
             Assert.Equal({"001 1000|S", "001 1001|N", "002 2001|S"}, Linhas("SELECT NOTA, ENVIADO FROM TBL_CDP_VENDA ORDER BY NOTA"))
-            ClicaEnviaMovimentacao(formulario)
+            Clica(formulario.btnEnviaDados)
         End Using
         Assert.Equal({"001 1000|S", "001 1001|S", "002 2001|S"}, Linhas("SELECT NOTA, ENVIADO FROM TBL_CDP_VENDA ORDER BY NOTA"))
         Assert.Single(File.ReadAllLines(ArquivoRecebidos), Function(linha) linha.Contains("""numero"":""1001"""))
@@ -107,7 +103,7 @@ Public Class EnvioTests
         Executa("INSERT INTO TBL_CDP_FECHAMENTO VALUES (1, @p0, 10, 1, 0, 0, 'S')", dia)
         Using formulario = AbreFormulario()
             formulario.dtpFechamento.Value = dia
-            Mensagens(Sub() formulario.btnreenviaFechamento.PerformClick())
+            Clica(formulario.btnreenviaFechamento)
         End Using
         Assert.Equal({"1|45|1|S"}, Linhas("SELECT NR_CAIXA, VALORMOV, MOVIMENTO, ENVIADO FROM TBL_CDP_FECHAMENTO"))
         Assert.Contains("/cajas/1/cierresDiarios" & vbTab & "{""fechaVentas"":""" & dia.ToString("yyyy-MM-dd") & """,""montoVentaLiquida"":45,", Recebidos())

@@ -36,7 +36,7 @@ Public Class PromocoesTests
         Executa("INSERT INTO TBL_CDP_PROMOCAO (ID, TITULO) VALUES (999, 'vigente')")
         Using formulario = AbreFormulario()
             formulario.TabGeral.SelectedTab = formulario.tabRecebimento
-            Assert.Equal({"Não autorizado, favor atualizar token de acesso!"}, Mensagens(Sub() formulario.btnRecebePromo.PerformClick()))
+            Assert.Equal({"Não autorizado, favor atualizar token de acesso!"}, Clica(formulario.btnRecebePromo))
             Assert.True(formulario.btnRecebePromo.Enabled)
         End Using
         Assert.Equal({"999"}, Linhas("SELECT ID FROM TBL_CDP_PROMOCAO"))
@@ -50,9 +50,9 @@ Public Class PromocoesTests
         File.WriteAllText(Path.Combine(PastaDados, "1_1_solicitudes_movimientos.json"), pedidos)
         Using formulario = AbreFormulario()
             formulario.TabGeral.SelectedTab = formulario.solicitacao
-            Assert.Equal({"Não foi encontrado solicitaçoes de reenvio de fechamento Diario "}, Mensagens(Sub() formulario.btnVerificaFechamentoPedente.PerformClick()))
+            Assert.Equal({"Não foi encontrado solicitaçoes de reenvio de fechamento Diario "}, Clica(formulario.btnVerificaFechamentoPedente))
             Assert.Equal("", formulario.TextBox1.Text)
-            Assert.Empty(Mensagens(Sub() formulario.btnVerificaVendasPendentes.PerformClick()))
+            Assert.Empty(Clica(formulario.btnVerificaVendasPendentes))
             Assert.Equal(pedidos, formulario.TextBox1.Text)
         End Using
     End Sub
