@@ -4,8 +4,8 @@ Imports System.Text
 
 Module EnviaPostMovimentoModulo
     ''' <summary>
-    ''' Returns the HTTP status code as text, for example "200", or "7" when the server answered
-    ''' with an error status.
+    ''' Returns the HTTP status code as text, for example "200", or the WebExceptionStatus number
+    ''' when the request failed, for example "7" when the server answered with an error status.
     ''' </summary>
     Public Function EnviaPostMovimento(ByVal empresa As Empresa, ByVal uri As String, ByVal jsonPost As String) As String
         Dim httpResponse As HttpWebResponse
@@ -38,13 +38,14 @@ Module EnviaPostMovimentoModulo
             httpResponse = httpRequest.GetResponse 'obtenho o http response
         Catch ex As WebException
             responseString = ex.Status
+            ex.Response?.Close()
         End Try
 
         Dim statusCode As String
         ' 7 is WebExceptionStatus.ProtocolError, so a rejected request returns "7" instead of its
         ' HTTP code.
-        If responseString = 7 Then
-            statusCode = 7
+        If responseString <> 0 Then
+            statusCode = responseString
         Else
             statusCode = httpResponse.StatusCode
             httpResponse.Close()

@@ -8,6 +8,7 @@ Public Class FrmPrincipal
     Dim dbhost As String
     Dim dbLocal As String
     Dim dbtipo As String
+    Dim dbSenha As String
     Dim conFB As String
     Dim conDFEFB As String
     Dim empresaConfig As Empresa
@@ -21,6 +22,7 @@ Public Class FrmPrincipal
 
         If appContador > 1 Then
             Me.Close()
+            Exit Sub
         End If
 
         empresaConfig = New Empresa
@@ -36,16 +38,18 @@ Public Class FrmPrincipal
                     dbLocal = ini.Substring(6)
                 ElseIf ini.Substring(0, 4) = "TIPO" Then
                     dbtipo = ini.Substring(5)
+                ElseIf ini.Substring(0, 4) = "SENH" Then
+                    dbSenha = ini.Substring(6)
                 End If
                 ini = sr.ReadLine()
             Loop
             sr.Close()
             If dbtipo = "LOCAL" Then
-                conFB = "User=SYSDBA;Password=masterkey;Database=" & dbLocal & ";DataSource=localhost;Port=3050;Dialect=3;"
-                conDFEFB = "User=SYSDBA;Password=masterkey;Database=" & dbLocal.Replace("DORMENOFB.FDB", "MCDFEFB.FDB") & ";DataSource=localhost;Port=3050;Dialect=3;"
+                conFB = "User=SYSDBA;Password=" & dbSenha & ";Database=" & dbLocal & ";DataSource=localhost;Port=3050;Dialect=3;"
+                conDFEFB = "User=SYSDBA;Password=" & dbSenha & ";Database=" & dbLocal.Replace("DORMENOFB.FDB", "MCDFEFB.FDB") & ";DataSource=localhost;Port=3050;Dialect=3;"
             Else
-                conFB = "User=SYSDBA;Password=masterkey;Database=" & dbLocal & ";DataSource=" & dbhost & ";Port=3050;Dialect=3;"
-                conDFEFB = "User=SYSDBA;Password=masterkey;Database=" & dbLocal.Replace("DORMENOFB.FDB", "MCDFEFB.FDB") & ";DataSource=" & dbhost & ";Port=3050;Dialect=3;"
+                conFB = "User=SYSDBA;Password=" & dbSenha & ";Database=" & dbLocal & ";DataSource=" & dbhost & ";Port=3050;Dialect=3;"
+                conDFEFB = "User=SYSDBA;Password=" & dbSenha & ";Database=" & dbLocal.Replace("DORMENOFB.FDB", "MCDFEFB.FDB") & ";DataSource=" & dbhost & ";Port=3050;Dialect=3;"
             End If
         Else
             MessageBox.Show("Nao foi localizado o arquivo de configuração de base de dados", "MC Integração", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -141,12 +145,14 @@ Public Class FrmPrincipal
         Dim select1 As String
         Dim cn As New FbConnection(conFB)
         cn.Open()
+        Dim tr As FbTransaction = cn.BeginTransaction()
+        Try
 
         select1 = "DELETE FROM TBL_CDP_PROMOCAO "
-        Dim cmd As New FbCommand(select1, cn)
+        Dim cmd As New FbCommand(select1, cn, tr)
         cmd.ExecuteNonQuery()
         select1 = "DELETE FROM TBL_CDP_ITENS "
-        cmd = New FbCommand(select1, cn)
+        cmd = New FbCommand(select1, cn, tr)
         cmd.ExecuteNonQuery()
 
         Dim objRetorPromocao As Resultado
@@ -182,7 +188,7 @@ Public Class FrmPrincipal
             Dim insert As String = "INSERT INTO TBL_CDP_PROMOCAO( ID,TITULO,DESCRICAO,TIPO,DT_INI," & _
             "DT_FIM,LIMITE_CUPOM,NR_PROMO,AUTOR)VALUES(@ID,@TITULO,@DESCRICAO,@TIPO,@DT_INI,@DT_FIM,@LIMITE_CUPOM,@NR_PROMO,'Scanntech')"
 
-            Dim cmd2 As New FbCommand(insert, cn)
+            Dim cmd2 As New FbCommand(insert, cn, tr)
             cmd2.Parameters.AddWithValue("@ID", objRetorPromocao.results(i).id)
             cmd2.Parameters.AddWithValue("@TITULO", If(objRetorPromocao.results(i).titulo, ""))
             cmd2.Parameters.AddWithValue("@DESCRICAO", If(objRetorPromocao.results(i).descripcion, ""))
@@ -195,7 +201,7 @@ Public Class FrmPrincipal
                 Dim InsertListapromo As String = "UPDATE OR INSERT INTO TBL_CDP_LISTA_PROMOCAO( ID,TITULO,DESCRICAO,TIPO,DT_INI," & _
                 "DT_FIM,LIMITE_CUPOM,NR_PROMO,AUTOR)VALUES(@ID,@TITULO,@DESCRICAO,@TIPO,@DT_INI,@DT_FIM,@LIMITE_CUPOM,@NR_PROMO,'Scanntech') matching (ID)"
 
-                Dim cmd3 As New FbCommand(InsertListapromo, cn)
+                Dim cmd3 As New FbCommand(InsertListapromo, cn, tr)
                 cmd3.Parameters.AddWithValue("@ID", objRetorPromocao.results(i).id)
                 cmd3.Parameters.AddWithValue("@TITULO", If(objRetorPromocao.results(i).titulo, ""))
                 cmd3.Parameters.AddWithValue("@DESCRICAO", If(objRetorPromocao.results(i).descripcion, ""))
@@ -206,7 +212,7 @@ Public Class FrmPrincipal
                 cmd3.Parameters.AddWithValue("@NR_PROMO", tipopromocao)
 
                 cmd3.ExecuteNonQuery()
-                Salva_log_Promo(objRetorPromocao.results(i).titulo.ToString)
+                Salva_log_Promo(If(objRetorPromocao.results(i).titulo, ""))
 
             Dim cont As Integer
             For cont = 0 To objRetorPromocao.results(i).detalles.condiciones.items.Count - 1
@@ -225,7 +231,7 @@ Public Class FrmPrincipal
                     insert = "INSERT INTO TBL_CDP_ITENS( CODBARRAS,NOME,PRECO,DESCONTO," &
                     "PAGA,BENEFICIO,QUANTIDADE,ID_PROMOCAO,TP_PROMOCAO,DT_INI,DT_FIM,NR_PROMO,LIMITE_CUPOM" &
                     ")VALUES(@CODBARRAS,@NOME,@PRECO,@DESCONTO,@PAGA,'N',@QUANTIDADE,@ID_PROMOCAO,@TP_PROMOCAO,@DT_INI,@DT_FIM,@NR_PROMO,@LIMITE_CUPOM)"
-                    cmd2 = New FbCommand(insert, cn)
+                    cmd2 = New FbCommand(insert, cn, tr)
                     cmd2.Parameters.AddWithValue("@CODBARRAS", objRetorPromocao.results(i).detalles.condiciones.items(cont).articulos(contproduto).codigoBarras)
                     cmd2.Parameters.AddWithValue("@NOME", If(objRetorPromocao.results(i).detalles.condiciones.items(cont).articulos(contproduto).nombre, ""))
                     cmd2.Parameters.AddWithValue("@PRECO", objRetorPromocao.results(i).detalles.precio)
@@ -251,8 +257,12 @@ Public Class FrmPrincipal
     
         End Try
         Dim InsertLog As String = "UPDATE OR INSERT INTO TBL_CDP_INTEGRADOR( ID,HORA,VERSAO)VALUES(1, CURRENT_TIME,'" & Me.Text & "') matching (ID)"
-        Dim cmd4 As New FbCommand(InsertLog, cn)
+        Dim cmd4 As New FbCommand(InsertLog, cn, tr)
         cmd4.ExecuteNonQuery()
+        tr.Commit()
+        Catch ex As Exception
+            ' An answer that is not a list of promotions is rolled back, leaving the promotions as they were.
+        End Try
         cn.Close()
         Try
             btnRecebePromo.Enabled = True
@@ -442,6 +452,11 @@ Public Class FrmPrincipal
         cmd.Parameters.AddWithValue("@IDLOCAL", txtCodLocal.Text)
         cmd.ExecuteNonQuery()
         cn.Close()
+        empresaConfig.enderecoAPI = If(CStr(cmbURL.SelectedItem), "")
+        empresaConfig.idEmpresa = txtCodEmpresa.Text
+        empresaConfig.intervalo = If(CStr(cmbIntervalo.SelectedItem), "")
+        empresaConfig.idLocal = txtCodLocal.Text
+        If cmbIntervalo.SelectedIndex >= 0 Then TimerEnviaVendas.Interval = 60000 * empresaConfig.intervalo.Split(" ")(0)
         MessageBox.Show("Configuração salva com Sucesso!", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
         TabGeral.SelectedIndex = 0
     End Sub
@@ -508,10 +523,11 @@ Public Class FrmPrincipal
         '*****************************************************************************************
         ' Verifica se tem fechamento pendente
         '*****************************************************************************************
-        Dim selectFechamento = "select distinct tbl_cdp_venda.nr_caixa caixa,cast(emissao as date) dtfecha from tbl_cdp_venda where cast(emissao as date) ='" & dt_fecha & "' AND ENVIADO='S';"
+        Dim selectFechamento = "select distinct tbl_cdp_venda.nr_caixa caixa,cast(emissao as date) dtfecha from tbl_cdp_venda where cast(emissao as date) ='" & dt_fecha & "' AND ENVIADO='S'" & If(Val(nr_caixa_digitado) <> 0, " AND NR_CAIXA=@NR_CAIXA", "") & ";"
         Dim cmd5 As FbCommand
         Dim dr5 As FbDataReader
         cmd5 = New FbCommand(selectFechamento, cn)
+        If Val(nr_caixa_digitado) <> 0 Then cmd5.Parameters.AddWithValue("@NR_CAIXA", nr_caixa_digitado)
         dr5 = cmd5.ExecuteReader
         Do While dr5.Read
             atualizado = True

@@ -6,7 +6,9 @@ Public Class ConfiguracaoTests
     <Fact>
     Public Sub SalvarGravaConfiguracaoQueOProximoInicioLe()
         LimpaBanco()
-        Executa("UPDATE TBL_CDP_CONFIG SET ENDERECO_API='http://endereco.antigo'")
+        IniciaApi()
+        Executa("UPDATE TBL_CDP_CONFIG SET ENDERECO_API='http://endereco.antigo', SENHA_MC='Basic ZXJyYWRh'")
+        File.WriteAllText(Path.Combine(PastaDados, "77_88_solicitudes_movimientos.json"), "[{""caja"":3}]")
         Using formulario = AbreFormulario()
             formulario.TabGeral.SelectedTab = formulario.tabaconfig
             formulario.BtnCancelar.PerformClick()
@@ -15,11 +17,15 @@ Public Class ConfiguracaoTests
             formulario.txtCodEmpresa.Text = "77"
             formulario.txtCodLocal.Text = "88"
             formulario.cmbIntervalo.SelectedItem = "15 Minutos"
-            formulario.txtSenhaAPI.Text = "nova:chave"
+            formulario.txtSenhaAPI.Text = "loja:segredo"
             Assert.Equal({"Configuração salva com Sucesso!"}, Clica(formulario.btnSalvarConfiguração))
             Assert.Equal(0, formulario.TabGeral.SelectedIndex)
+            Assert.Equal(900000, formulario.TimerEnviaVendas.Interval)
+            formulario.TabGeral.SelectedTab = formulario.solicitacao
+            Clica(formulario.btnVerificaVendasPendentes)
+            Assert.Equal("[{""caja"":3}]", formulario.TextBox1.Text)
         End Using
-        Assert.Equal({"http://localhost:8085|77|88|15 Minutos|Basic bm92YTpjaGF2ZQ=="}, Linhas(Configuracao))
+        Assert.Equal({"http://localhost:8085|77|88|15 Minutos|Basic bG9qYTpzZWdyZWRv"}, Linhas(Configuracao))
         Using formulario = AbreFormulario()
             Assert.Equal("77", formulario.txtCodEmpresa.Text)
             Assert.Equal("88", formulario.txtCodLocal.Text)
@@ -29,7 +35,7 @@ Public Class ConfiguracaoTests
             formulario.txtCodLocal.Text = "89"
             Clica(formulario.btnSalvarConfiguração)
         End Using
-        Assert.Equal({"http://localhost:8085|77|89|15 Minutos|Basic bm92YTpjaGF2ZQ=="}, Linhas(Configuracao))
+        Assert.Equal({"http://localhost:8085|77|89|15 Minutos|Basic bG9qYTpzZWdyZWRv"}, Linhas(Configuracao))
     End Sub
 
     <Fact>

@@ -22,12 +22,13 @@ Public Class EnvioTests
         IniciaApi()
         InsereVendaComItensEPagamentos()
         InsereVenda("001 1002", 11, 20D, 0D, "S", 2, "N")
+        InsereVenda("001 1003", 12, 10D, 0D, "N", 1, "N")
         Using formulario = AbreFormulario()
             Assert.Equal({"Envio de movimentação realizado com sucesso! "}, Clica(formulario.btnEnviaDados))
             Assert.Contains("CX:1-001 1001 OK", formulario.txtLogEnvio.Text)
             Assert.Contains("CX:2-001 1002 OK", formulario.txtLogEnvio.Text)
         End Using
-        Assert.Equal({"001 1001|S", "001 1002|S"}, Linhas("SELECT NOTA, ENVIADO FROM TBL_CDP_VENDA ORDER BY NOTA"))
+        Assert.Equal({"001 1001|S", "001 1002|S", "001 1003|S"}, Linhas("SELECT NOTA, ENVIADO FROM TBL_CDP_VENDA ORDER BY NOTA"))
         Dim postados = Recebidos()
         Assert.Contains("/api-minoristas/api/v2/minoristas/1/locales/1/cajas/1/movimientos" & vbTab &
             "{""fecha"":""" & ontem.ToString("yyyy-MM-dd") & "T10:00:00.000-0300"",""numero"":""1001"",""descuentoTotal"":5,""recargoTotal"":0,""codigoMoneda"":""986"",""cotizacion"":1,""total"":45,""cancelacion"":false,""documentoCliente"":""""," &
@@ -49,6 +50,18 @@ Public Class EnvioTests
         End Using
         Assert.Equal({"E"}, Linhas("SELECT ENVIADO FROM TBL_CDP_VENDA"))
         Assert.Equal("", Recebidos())
+    End Sub
+
+    <Fact>
+    Public Sub VendaComApiForaDoArFicaComErro()
+        LimpaBanco()
+        Executa("UPDATE TBL_CDP_CONFIG SET ENDERECO_API='http://localhost:8086'")
+        InsereVenda("001 1001", 10, 50D, 5D, "N", 1, "N")
+        Using formulario = AbreFormulario()
+            Assert.Equal({"Envio de movimentação realizado com sucesso! "}, Clica(formulario.btnEnviaDados))
+            Assert.Contains("CX:1-001 1001 ERRO", formulario.txtLogEnvio.Text)
+        End Using
+        Assert.Equal({"E"}, Linhas("SELECT ENVIADO FROM TBL_CDP_VENDA"))
     End Sub
 
     <Fact>
@@ -100,12 +113,19 @@ Public Class EnvioTests
         IniciaApi()
         Dim dia = Today.AddDays(-5)
         InsereVenda("001 1001", 10, 50D, 5D, "N", 1, "S", dia)
+        InsereVenda("002 2001", 10, 20D, 0D, "N", 2, "S", dia)
         Executa("INSERT INTO TBL_CDP_FECHAMENTO VALUES (1, @p0, 10, 1, 0, 0, 'S')", dia)
+        Executa("INSERT INTO TBL_CDP_FECHAMENTO VALUES (2, @p0, 10, 1, 0, 0, 'S')", dia)
         Using formulario = AbreFormulario()
             formulario.dtpFechamento.Value = dia
+            formulario.txtNrCxFechamentoCaixa.Text = "2"
+            Clica(formulario.btnreenviaFechamento)
+            Assert.Equal({"1|10|1|S", "2|20|1|S"}, Linhas("SELECT NR_CAIXA, VALORMOV, MOVIMENTO, ENVIADO FROM TBL_CDP_FECHAMENTO ORDER BY NR_CAIXA"))
+            Assert.DoesNotContain("/cajas/1/", Recebidos())
+            formulario.txtNrCxFechamentoCaixa.Text = "0"
             Clica(formulario.btnreenviaFechamento)
         End Using
-        Assert.Equal({"1|45|1|S"}, Linhas("SELECT NR_CAIXA, VALORMOV, MOVIMENTO, ENVIADO FROM TBL_CDP_FECHAMENTO"))
+        Assert.Equal({"1|45|1|S", "2|20|1|S"}, Linhas("SELECT NR_CAIXA, VALORMOV, MOVIMENTO, ENVIADO FROM TBL_CDP_FECHAMENTO ORDER BY NR_CAIXA"))
         Assert.Contains("/cajas/1/cierresDiarios" & vbTab & "{""fechaVentas"":""" & dia.ToString("yyyy-MM-dd") & """,""montoVentaLiquida"":45,", Recebidos())
     End Sub
 End Class

@@ -43,6 +43,24 @@ Public Class PromocoesTests
     End Sub
 
     <Fact>
+    Public Sub RespostaInvalidaMantemAsPromocoesEPromocaoSemTituloEntra()
+        LimpaBanco()
+        IniciaApi()
+        Executa("INSERT INTO TBL_CDP_PROMOCAO (ID, TITULO) VALUES (999, 'vigente')")
+        Executa("INSERT INTO TBL_CDP_ITENS (CODBARRAS, ID_PROMOCAO) VALUES ('7891000100103', 999)")
+        Dim promocoes = Path.Combine(PastaDados, "1_1_promocionesConLimitePorTicket.json")
+        File.WriteAllText(promocoes, "{""mensaje"":""servicio en mantenimiento""}")
+        Using formulario = AbreFormulario()
+            formulario.TabGeral.SelectedTab = formulario.tabRecebimento
+            formulario.btnRecebePromo.PerformClick()
+            Assert.Equal({"999|999"}, Linhas("SELECT P.ID, I.ID_PROMOCAO FROM TBL_CDP_PROMOCAO P, TBL_CDP_ITENS I"))
+            File.WriteAllText(promocoes, "{""results"":[{""id"":104,""tipo"":""PRECIO_FIJO"",""vigenciaDesde"":""2026-12-01T00:00:00"",""vigenciaHasta"":""2026-12-31T00:00:00"",""detalles"":{""condiciones"":{""items"":[]}}}]}")
+            formulario.btnRecebePromo.PerformClick()
+        End Using
+        Assert.Equal({"104||5"}, Linhas("SELECT ID, TITULO, NR_PROMO FROM TBL_CDP_PROMOCAO"))
+    End Sub
+
+    <Fact>
     Public Sub SolicitacoesDeReenvioAvisamQuandoNaoHaEMostramAsQueHa()
         LimpaBanco()
         IniciaApi()
