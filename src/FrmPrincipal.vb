@@ -523,11 +523,12 @@ Public Class FrmPrincipal
         '*****************************************************************************************
         ' Verifica se tem fechamento pendente
         '*****************************************************************************************
-        Dim selectFechamento = "select distinct tbl_cdp_venda.nr_caixa caixa,cast(emissao as date) dtfecha from tbl_cdp_venda where cast(emissao as date) ='" & dt_fecha & "' AND ENVIADO='S'" & If(Val(nr_caixa_digitado) <> 0, " AND NR_CAIXA=@NR_CAIXA", "") & ";"
+        Dim umCaixa As Boolean = Val(nr_caixa_digitado) <> 0
+        Dim selectFechamento = "select distinct tbl_cdp_venda.nr_caixa caixa,cast(emissao as date) dtfecha from tbl_cdp_venda where cast(emissao as date) ='" & dt_fecha & "' AND ENVIADO='S'" & If(umCaixa, " AND NR_CAIXA=@NR_CAIXA", "") & ";"
         Dim cmd5 As FbCommand
         Dim dr5 As FbDataReader
         cmd5 = New FbCommand(selectFechamento, cn)
-        If Val(nr_caixa_digitado) <> 0 Then cmd5.Parameters.AddWithValue("@NR_CAIXA", nr_caixa_digitado)
+        If umCaixa Then cmd5.Parameters.AddWithValue("@NR_CAIXA", nr_caixa_digitado)
         dr5 = cmd5.ExecuteReader
         Do While dr5.Read
             atualizado = True
