@@ -416,7 +416,7 @@ Public Class FrmPrincipal
 
     End Function
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles btnSalvarConfiguração.Click
+    Private Sub btnSalvarConfiguração_Click(sender As Object, e As EventArgs) Handles btnSalvarConfiguração.Click
         If txtSenhaAPI.Text = "" Then
             MessageBox.Show("O Campo Senha API não pode estar vazio!", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
@@ -628,8 +628,8 @@ Public Class FrmPrincipal
             Dim urlenvio As String
             urlenvio = "/api-minoristas/api/v2/minoristas/" & empresaConfig.idEmpresa & "/locales/" & empresaConfig.idLocal & "/cajas/" & dr3.Item("NR_CAIXA").ToString & "/cierresDiarios"
 
-            Dim venda1 = JsonEnvio.Serialize(envioFechamento)
-            retornostatus = EnviaPostMovimentoModulo.EnviaPostMovimento(empresaConfig, urlenvio, venda1)
+            Dim jsonFechamento = JsonEnvio.Serialize(envioFechamento)
+            retornostatus = EnviaPostMovimentoModulo.EnviaPostMovimento(empresaConfig, urlenvio, jsonFechamento)
             Dim dtFechaRegistro As String = dr3.Item("DT_FECHA")
             Dim updatestring = ""
             If retornostatus = "200" Or retornostatus = "208" Then
@@ -648,7 +648,7 @@ Public Class FrmPrincipal
 
     End Function
 
-    Private Sub txtNrCxFechamentoCaixa_TextChanged(sender As Object, e As KeyPressEventArgs) Handles txtNrCxFechamentoCaixa.KeyPress
+    Private Sub txtNrCxFechamentoCaixa_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtNrCxFechamentoCaixa.KeyPress
         If Not Asc(e.KeyChar) = 8 Then
             If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
                 e.Handled = True
@@ -657,7 +657,7 @@ Public Class FrmPrincipal
         End If
     End Sub
 
-    Private Sub txtNrCxMovimentacao_TextChanged(sender As Object, e As KeyPressEventArgs) Handles txtNrCxMovimentacao.KeyPress
+    Private Sub txtNrCxMovimentacao_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtNrCxMovimentacao.KeyPress
         If Not Asc(e.KeyChar) = 8 Then
             If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
                 e.Handled = True
@@ -804,15 +804,15 @@ Public Class FrmPrincipal
     End Sub
 
     Private Sub btnVerificaVendasPendentes_Click(sender As Object, e As EventArgs) Handles btnVerificaVendasPendentes.Click
-        Dim retornoSolicitacaoFechamento As String
+        Dim retornoSolicitacaoVendas As String
 
-        retornoSolicitacaoFechamento = EnviaGetModule.Enviaget(empresaConfig, "/api-minoristas/api/v2/minoristas/" & empresaConfig.idEmpresa & "/locales/" & empresaConfig.idLocal & "/solicitudes/movimientos")
-        If retornoSolicitacaoFechamento = "[]" Then
+        retornoSolicitacaoVendas = EnviaGetModule.Enviaget(empresaConfig, "/api-minoristas/api/v2/minoristas/" & empresaConfig.idEmpresa & "/locales/" & empresaConfig.idLocal & "/solicitudes/movimientos")
+        If retornoSolicitacaoVendas = "[]" Then
 
             MessageBox.Show("Não foi encontrado solicitaçoes de reenvio de vendas ", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-        ElseIf retornoSolicitacaoFechamento <> "null" Then
-            TextBox1.Text = retornoSolicitacaoFechamento
+        ElseIf retornoSolicitacaoVendas <> "null" Then
+            TextBox1.Text = retornoSolicitacaoVendas
         End If
 
     End Sub
