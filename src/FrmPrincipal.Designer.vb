@@ -45,7 +45,7 @@ Partial Class FrmPrincipal
         Me.txtResuldadoRecebePromo = New System.Windows.Forms.TextBox()
         Me.btnRecebePromo = New System.Windows.Forms.Button()
         Me.solicitacao = New System.Windows.Forms.TabPage()
-        Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.txtSolicitacoes = New System.Windows.Forms.TextBox()
         Me.btnVerificaVendasPendentes = New System.Windows.Forms.Button()
         Me.btnVerificaFechamentoPedente = New System.Windows.Forms.Button()
         Me.tabaconfig = New System.Windows.Forms.TabPage()
@@ -284,7 +284,7 @@ Partial Class FrmPrincipal
         '
         'solicitacao
         '
-        Me.solicitacao.Controls.Add(Me.TextBox1)
+        Me.solicitacao.Controls.Add(Me.txtSolicitacoes)
         Me.solicitacao.Controls.Add(Me.btnVerificaVendasPendentes)
         Me.solicitacao.Controls.Add(Me.btnVerificaFechamentoPedente)
         Me.solicitacao.Location = New System.Drawing.Point(4, 22)
@@ -295,15 +295,15 @@ Partial Class FrmPrincipal
         Me.solicitacao.Text = "Solicitações de reenvio"
         Me.solicitacao.UseVisualStyleBackColor = True
         '
-        'TextBox1
+        'txtSolicitacoes
         '
-        Me.TextBox1.Location = New System.Drawing.Point(3, 120)
-        Me.TextBox1.Multiline = True
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.ReadOnly = True
-        Me.TextBox1.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.TextBox1.Size = New System.Drawing.Size(310, 202)
-        Me.TextBox1.TabIndex = 10
+        Me.txtSolicitacoes.Location = New System.Drawing.Point(3, 120)
+        Me.txtSolicitacoes.Multiline = True
+        Me.txtSolicitacoes.Name = "txtSolicitacoes"
+        Me.txtSolicitacoes.ReadOnly = True
+        Me.txtSolicitacoes.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.txtSolicitacoes.Size = New System.Drawing.Size(310, 202)
+        Me.txtSolicitacoes.TabIndex = 10
         '
         'btnVerificaVendasPendentes
         '
@@ -529,7 +529,7 @@ Partial Class FrmPrincipal
     Friend WithEvents txtNrCxMovimentacao As System.Windows.Forms.TextBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents solicitacao As System.Windows.Forms.TabPage
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtSolicitacoes As System.Windows.Forms.TextBox
     Friend WithEvents btnVerificaVendasPendentes As System.Windows.Forms.Button
     Friend WithEvents btnVerificaFechamentoPedente As System.Windows.Forms.Button
     Friend WithEvents cmbIntervalo As System.Windows.Forms.ComboBox

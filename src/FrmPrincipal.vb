@@ -799,7 +799,7 @@ Public Class FrmPrincipal
             MessageBox.Show("Não foi encontrado solicitaçoes de reenvio de fechamento Diario ", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         ElseIf retornoSolicitacaoFechamento <> "null" Then
-            TextBox1.Text = retornoSolicitacaoFechamento
+            txtSolicitacoes.Text = retornoSolicitacaoFechamento
         End If
     End Sub
 
@@ -812,7 +812,7 @@ Public Class FrmPrincipal
             MessageBox.Show("Não foi encontrado solicitaçoes de reenvio de vendas ", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         ElseIf retornoSolicitacaoVendas <> "null" Then
-            TextBox1.Text = retornoSolicitacaoVendas
+            txtSolicitacoes.Text = retornoSolicitacaoVendas
         End If
 
     End Sub

@@ -23,7 +23,7 @@ Public Class ConfiguracaoTests
             Assert.Equal(900000, formulario.TimerEnviaVendas.Interval)
             formulario.TabGeral.SelectedTab = formulario.solicitacao
             Clica(formulario.btnVerificaVendasPendentes)
-            Assert.Equal("[{""caja"":3}]", formulario.TextBox1.Text)
+            Assert.Equal("[{""caja"":3}]", formulario.txtSolicitacoes.Text)
         End Using
         Assert.Equal({"http://localhost:8085|77|88|15 Minutos|Basic bG9qYTpzZWdyZWRv"}, Linhas(Configuracao))
         Using formulario = AbreFormulario()

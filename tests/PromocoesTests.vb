@@ -69,9 +69,9 @@ Public Class PromocoesTests
         Using formulario = AbreFormulario()
             formulario.TabGeral.SelectedTab = formulario.solicitacao
             Assert.Equal({"Não foi encontrado solicitaçoes de reenvio de fechamento Diario "}, Clica(formulario.btnVerificaFechamentoPedente))
-            Assert.Equal("", formulario.TextBox1.Text)
+            Assert.Equal("", formulario.txtSolicitacoes.Text)
             Assert.Empty(Clica(formulario.btnVerificaVendasPendentes))
-            Assert.Equal(pedidos, formulario.TextBox1.Text)
+            Assert.Equal(pedidos, formulario.txtSolicitacoes.Text)
         End Using
     End Sub
 End Class
