@@ -9,9 +9,6 @@ Module EnviaPostMovimentoModulo
     ''' </summary>
     Public Function EnviaPostMovimento(ByVal empresa As Empresa, ByVal uri As String, ByVal jsonPost As String) As String
         Dim httpResponse As HttpWebResponse
-        Dim postJson As String = jsonPost
-        Dim endereco As String
-        endereco = empresa.enderecoAPI & uri
         Dim httpRequest As HttpWebRequest = WebRequest.CreateHttp(empresa.enderecoAPI & uri)
         httpRequest.Headers.Add("pdv-version", empresa.versaoPDV)
         httpRequest.Headers.Add("backEnd-version", empresa.versaobackend)
@@ -20,9 +17,9 @@ Module EnviaPostMovimentoModulo
         httpRequest.ContentType = "application/json"
         ' Length is the UTF-8 byte count, not the character count: "ação" has 4 characters but 6
         ' bytes.
-        httpRequest.ContentLength = System.Text.Encoding.UTF8.GetBytes(postJson).Length
+        httpRequest.ContentLength = System.Text.Encoding.UTF8.GetBytes(jsonPost).Length
 
-        Dim data() As Byte = System.Text.Encoding.UTF8.GetBytes(postJson)
+        Dim data() As Byte = System.Text.Encoding.UTF8.GetBytes(jsonPost)
 
         Try
             Dim stream As Stream = httpRequest.GetRequestStream 'retorna a stream do request

@@ -312,7 +312,6 @@ Public Class FrmPrincipal
         Dim cmd100 As New FbCommand(selectItensNotas, cn3)
         Dim dr100 As FbDataReader
         dr100 = cmd100.ExecuteReader
-        Dim listavendas As New List(Of Venda)
         Do While dr100.Read()
 
             Dim vendaAtual As New Venda
@@ -359,8 +358,6 @@ Public Class FrmPrincipal
             Dim drtroco As FbDataReader
             drtroco = cmdtroco.ExecuteReader
             Do While drtroco.Read()
-                Dim pagamentoVenda As New pagos
-
                 TotalTroco = drtroco.Item("AN13_VALOR_PARC") * (-1)
 
             Loop
@@ -388,7 +385,6 @@ Public Class FrmPrincipal
                 vendaAtual.numero = "-" & vendaAtual.numero
             End If
 
-            listavendas.Add(vendaAtual)
             Dim venda1 As String
             venda1 = JsonEnvio.Serialize(vendaAtual)
             Dim urlEnvio As String
@@ -516,7 +512,6 @@ Public Class FrmPrincipal
 
         Dim cn As New FbConnection(conFB)
         cn.Open()
-        Dim data As String = dtpFechamento.Value.Date
         Dim JsonEnvio As JavaScriptSerializer = New JavaScriptSerializer()
         Dim atualizado As Boolean
         atualizado = True
