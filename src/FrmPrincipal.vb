@@ -644,8 +644,8 @@ Public Class FrmPrincipal
     End Function
 
     Private Sub txtNrCxFechamentoCaixa_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtNrCxFechamentoCaixa.KeyPress
-        If Not Asc(e.KeyChar) = 8 Then
-            If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
+        If Not e.KeyChar = ControlChars.Back Then
+            If Asc(e.KeyChar) < Asc("0"c) Or Asc(e.KeyChar) > Asc("9"c) Then
                 e.Handled = True
                 Exit Sub
             End If
@@ -653,8 +653,8 @@ Public Class FrmPrincipal
     End Sub
 
     Private Sub txtNrCxMovimentacao_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtNrCxMovimentacao.KeyPress
-        If Not Asc(e.KeyChar) = 8 Then
-            If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
+        If Not e.KeyChar = ControlChars.Back Then
+            If Asc(e.KeyChar) < Asc("0"c) Or Asc(e.KeyChar) > Asc("9"c) Then
                 e.Handled = True
                 Exit Sub
             End If
