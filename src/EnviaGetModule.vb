@@ -25,8 +25,6 @@ Module EnviaGetModule
             ' 401 is matched anywhere in the exception text; other failures show no message.
             If ex.ToString.Contains(401) Then
                 MessageBox.Show("Não autorizado, favor atualizar token de acesso!", "CYNOVIA Integração Clube De Promoçoes", MessageBoxButtons.OK, MessageBoxIcon.Hand)
-            Else
-
             End If
 
             Return "null"
