@@ -10,7 +10,7 @@ Module Ambiente
     Public PastaDados, ArquivoRecebidos As String
     Private api As Process
 
-    ' Empties the tables the jobs fill and puts back the configuration row of db/schema.sql.
+    ' Empties the tables the program fills and puts back the configuration row of db/schema.sql.
     Sub LimpaBanco()
         For Each tabela In {"TBL_CDP_PROMOCAO", "TBL_CDP_LISTA_PROMOCAO", "TBL_CDP_ITENS", "TBL_CDP_VENDA", "TBL_CDP_ITENSVENDA", "MC13_PARCELAS", "MC44FRPGTO", "TBL_CDP_FECHAMENTO"}
             Executa("DELETE FROM " & tabela)
