@@ -442,15 +442,15 @@ Public Class FrmPrincipal
         End If
 
         cmd = New FbCommand(sql, cn)
-        cmd.Parameters.AddWithValue("@ENDERECO_API", If(CStr(cmbURL.SelectedItem), ""))
+        cmd.Parameters.AddWithValue("@ENDERECO_API", If(cmbURL.SelectedItem, ""))
         cmd.Parameters.AddWithValue("@IDEMPRESA", txtCodEmpresa.Text)
-        cmd.Parameters.AddWithValue("@INTERVALO_ENVIO", If(CStr(cmbIntervalo.SelectedItem), ""))
+        cmd.Parameters.AddWithValue("@INTERVALO_ENVIO", If(cmbIntervalo.SelectedItem, ""))
         cmd.Parameters.AddWithValue("@IDLOCAL", txtCodLocal.Text)
         cmd.ExecuteNonQuery()
         cn.Close()
-        empresaConfig.enderecoAPI = If(CStr(cmbURL.SelectedItem), "")
+        empresaConfig.enderecoAPI = If(cmbURL.SelectedItem, "")
         empresaConfig.idEmpresa = txtCodEmpresa.Text
-        empresaConfig.intervalo = If(CStr(cmbIntervalo.SelectedItem), "")
+        empresaConfig.intervalo = If(cmbIntervalo.SelectedItem, "")
         empresaConfig.idLocal = txtCodLocal.Text
         If cmbIntervalo.SelectedIndex >= 0 Then TimerEnviaVendas.Interval = 60000 * empresaConfig.intervalo.Split(" ")(0)
         MessageBox.Show("Configuração salva com Sucesso!", "MC Integração Clube de Promoções", MessageBoxButtons.OK, MessageBoxIcon.Information)
